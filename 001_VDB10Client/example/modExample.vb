@@ -39,7 +39,8 @@ Module modExample
         Console.WriteLine("The display is shown. Press Enter to terminate the driver.")
         Console.ReadLine()
         proxy.Terminate()
-        proxy.Close()
+        ' Under Mono, Close on a duplex channel waits out its timeout; nothing is pending here.
+        proxy.Abort()
     End Sub
 
 End Module
