@@ -156,6 +156,10 @@ Public Class Driver
   End Sub
   Public Sub ScreenSetFocus() Implements iDriver.ScreenSetFocus
     Try
+      If SynchronizationContext.Current Is Nothing Then
+        SyncContext.Post(Sub() ScreenSetFocus(), Nothing)
+        Exit Sub
+      End If
       VideoHost.Show()
       If VideoHost.WindowState = FormWindowState.Minimized Then VideoHost.WindowState = FormWindowState.Normal
       VideoHost.BringToFront()
@@ -214,6 +218,10 @@ Public Class Driver
   Public Sub Initialize(InstanceName As String) Implements iDriver.Initialize
     'all I do is create the CTRL
     Try
+      If SynchronizationContext.Current Is Nothing Then
+        SyncContext.Post(Sub() Initialize(InstanceName), Nothing)
+        Exit Sub
+      End If
       GetAppDataPath()
       Dim lastUserFeeback As String = "Starting Pylon App"
       Me.UpdateUserFeedback(lastUserFeeback, 0)
@@ -618,7 +626,7 @@ Public Class errorhandler
   End Sub
   Public Sub ProvideFault(ByVal [error] As Exception, ByVal version As System.ServiceModel.Channels.MessageVersion, ByRef fault As Channels.Message) Implements IErrorHandler.ProvideFault
     'specify *FaultException message to return
-    Dim faultException As New FaultException("Server error encountered.")
+    Dim faultException As New FaultException("Server error encountered.", New FaultCode("Server"), OperationContext.Current.IncomingMessageHeaders.Action)
     ' Every fault built here carries only this fixed text and not the details of the original
     ' exception.
     Dim messageFault = faultException.CreateMessageFault()
