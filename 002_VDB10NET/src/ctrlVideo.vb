@@ -249,7 +249,7 @@ Partial Public Class ctrlVideo
             lstStatus.ResumeLayout()
         End If
     End Sub
-    Private Sub Panel1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Panel1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbVideo.MouseDown
         Try
             Select Case e.Button
                 Case Windows.Forms.MouseButtons.Left
@@ -290,7 +290,7 @@ Partial Public Class ctrlVideo
             ExceptionHandler("Panel1_MouseDown", ex, ErrModID)
         End Try
     End Sub
-    Private Sub Panel1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Panel1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbVideo.MouseMove
         Dim PtrMovement As Point
         ' Any tracking mode other than off (0) counts as True here.
         If (MouseTrackinProgress) Then
@@ -341,7 +341,7 @@ Partial Public Class ctrlVideo
     End Sub
 
 
-    Private Sub Panel1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Panel1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbVideo.MouseUp
         Dim PtrMovement As New Point(e.X, e.Y)
         Try
 
@@ -395,8 +395,50 @@ Partial Public Class ctrlVideo
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Repaints the picture, and pbVideo_Paint draws the annotations over it, so they stay over
+    ''' each new frame.
+    ''' </summary>
     Public Sub AnnotateDisplay()
+        pbVideo.Invalidate()
+    End Sub
 
+    ''' <summary>
+    ''' Draws in display pixels. Image positions go to display pixels with the pan and zoom, the
+    ''' inverse of the mouse handlers; the result cross is given in display pixels already.
+    ''' </summary>
+    Private Sub pbVideo_Paint(sender As Object, e As PaintEventArgs) Handles pbVideo.Paint
+        Try
+            Dim xs(1) As Double, ys(1) As Double, xe(1) As Double, ye(1) As Double
+            Dim toDispX = Function(x As Double) CSng((x + PanOffs.X) * DispXZoom)
+            Dim toDispY = Function(y As Double) CSng((y + PanOffs.Y) * DispYZoom)
+            If gVSettings.ShowCenter Then
+                e.Graphics.DrawLine(Pens.Red, pbVideo.Width \ 2, 0, pbVideo.Width \ 2, pbVideo.Height)
+                e.Graphics.DrawLine(Pens.Red, 0, pbVideo.Height \ 2, pbVideo.Width, pbVideo.Height \ 2)
+            End If
+            If chkShowTarg.Checked Then
+                For Each rad As Short In {gVSettings.CrosshairSize, gVSettings.CrossHairSize2}
+                    DrawTarget(New Point(gVSettings.TargetX, gVSettings.Targety), rad, xs, ys, xe, ye)
+                    For r As Integer = 0 To 1
+                        e.Graphics.DrawLine(Pens.Yellow, toDispX(xs(r)), toDispY(ys(r)), toDispX(xe(r)), toDispY(ye(r)))
+                    Next
+                Next
+            End If
+            If chkShowResPos.Checked Then
+                DrawTarget(New Point(CInt(CrossPosX), CInt(CrossPosY)), 10, xs, ys, xe, ye)
+                For r As Integer = 0 To 1
+                    e.Graphics.DrawLine(Pens.Lime, CSng(xs(r)), CSng(ys(r)), CSng(xe(r)), CSng(ye(r)))
+                Next
+            End If
+            If chkShowRegion.Checked Then
+                Dim x1 As Single = toDispX(TrackSPoint.X), y1 As Single = toDispY(TrackSPoint.Y)
+                Dim x2 As Single = toDispX(TrackEPoint.X), y2 As Single = toDispY(TrackEPoint.Y)
+                e.Graphics.DrawRectangle(Pens.Cyan, Math.Min(x1, x2), Math.Min(y1, y2), Math.Abs(x2 - x1), Math.Abs(y2 - y1))
+            End If
+        Catch ex As Exception
+            'report the error
+            ExceptionHandler("AnnotateDisplay", ex, ErrModID)
+        End Try
     End Sub
 
     Delegate Sub DelShowCrossAtPos(ByVal PosXPXL As Integer, ByVal PosYPXL As Integer, ByVal DoShow As Boolean, ByVal Colkey As Integer)
