@@ -153,6 +153,17 @@ Public Class Driver
 #End Region
 
   Public Sub SaveScreen(ByRef filename As String, Optional ByRef barnum As String = "") Implements iDriver.SaveScreen
+    Try
+      ' Send blocks until the UI thread has written the file, so it is there when this returns.
+      Dim file As String = filename
+      If SynchronizationContext.Current Is Nothing Then
+        SyncContext.Send(Sub() gVideoCTRL.SaveImage(file), Nothing)
+      Else
+        gVideoCTRL.SaveImage(file)
+      End If
+    Catch ex As Exception
+      ExceptionHandler("SaveScreen", ex, ErrModID)
+    End Try
   End Sub
   Public Sub ScreenSetFocus() Implements iDriver.ScreenSetFocus
     Try

@@ -193,6 +193,22 @@ Partial Public Class ctrlVideo
     End Sub
 
     Private Sub tbSaveImage_Click(sender As Object, e As EventArgs) Handles tbSaveImage.Click
+        Try
+            Using dlg As New SaveFileDialog With {.Filter = "PNG image|*.png", .DefaultExt = "png"}
+                If dlg.ShowDialog() = DialogResult.OK Then SaveImage(dlg.FileName)
+            End Using
+        Catch ex As Exception
+            ExceptionHandler("SaveImage", ex, ErrModID)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Saves the frame that the picture shows; a frame grabbed meanwhile waits for it.
+    ''' </summary>
+    Public Sub SaveImage(ByVal filename As String)
+        SyncLock pbVideo
+            pbVideo.Image.Save(filename)
+        End SyncLock
     End Sub
 
 
@@ -744,13 +760,15 @@ Partial Public Class ctrlVideo
                     converter.Convert(ptrBmp, bmpData.Stride * bmp.Height, grabResult)
                     bmp.UnlockBits(bmpData)
                     ' The old frame is disposed only after the new one is assigned, so the box
-                    ' never holds a disposed bitmap.
-                    Dim buff As Bitmap = CType(pbVideo.Image, Bitmap)
-                    pbVideo.Image = bmp
-                    pbVideo.SizeMode = PictureBoxSizeMode.StretchImage
-                    If buff IsNot Nothing Then
-                        buff.Dispose()
-                    End If
+                    ' never holds a disposed bitmap. The lock keeps SaveImage's frame whole.
+                    SyncLock pbVideo
+                        Dim buff As Bitmap = CType(pbVideo.Image, Bitmap)
+                        pbVideo.Image = bmp
+                        pbVideo.SizeMode = PictureBoxSizeMode.StretchImage
+                        If buff IsNot Nothing Then
+                            buff.Dispose()
+                        End If
+                    End SyncLock
                 End If
             End If
         Catch ex As Exception

@@ -161,4 +161,17 @@ Public Class DisplayTests
             Assert.Equal("Off", cam.Parameters(PLCamera.BslLightDeviceOperationMode).GetValue())
         End Using
     End Sub
+    <Fact>
+    Public Sub SaveScreenWritesTheShownPictureToTheGivenFile()
+        Using s As New Session(fx)
+            fx.OnUI(Sub() gVideoCTRL.tbGrab.PerformClick())
+            Assert.NotNull(NextFrame())
+            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "VDB10Tests-screen.png")
+            IO.File.Delete(file)
+            s.Proxy.SaveScreen(file, "")
+            Using saved As Image = Image.FromFile(file)
+                Assert.Equal(New Size(1440, 1080), saved.Size)
+            End Using
+        End Using
+    End Sub
 End Class
