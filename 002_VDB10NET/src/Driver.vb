@@ -154,13 +154,10 @@ Public Class Driver
 
   Public Sub SaveScreen(ByRef filename As String, Optional ByRef barnum As String = "") Implements iDriver.SaveScreen
     Try
-      ' Send blocks until the UI thread has written the file, so it is there when this returns.
+      ' Send runs the save on the UI thread, whatever thread calls, and returns once the file
+      ' is written.
       Dim file As String = filename
-      If SynchronizationContext.Current Is Nothing Then
-        SyncContext.Send(Sub() gVideoCTRL.SaveImage(file), Nothing)
-      Else
-        gVideoCTRL.SaveImage(file)
-      End If
+      SyncContext.Send(Sub() gVideoCTRL.SaveImage(file), Nothing)
     Catch ex As Exception
       ExceptionHandler("SaveScreen", ex, ErrModID)
     End Try
