@@ -95,9 +95,10 @@ End Class
 
 ''' <summary>
 ''' The one client that has called SetCallback and, unless told not to, Initialize on a fresh
-''' settings file; Dispose terminates the driver when it is still initialized. Under Mono the
-''' service stops accepting connections after a few sessions that got callbacks went away, so
-''' the tests share one.
+''' settings file; Dispose terminates the driver when it is still initialized. Under Mono, a
+''' service in this process stopped accepting connections after a few aborted proxies of this
+''' process had got callbacks (separate client processes were not affected), so the tests
+''' share one.
 ''' </summary>
 Public Class Session
     Implements IDisposable
