@@ -2,7 +2,12 @@
 ''' The display's settings, kept between runs in an XML file in GetAppDataPath's folder.
 ''' </summary>
 Public Class clsVideoSettings
-    Private Const SettingsFile As String = "VideoSettings.xml"
+    ''' <summary>
+    ''' The settings file, in GetAppDataPath's folder.
+    ''' </summary>
+    Friend Shared Function SettingsPath() As String
+        Return IO.Path.Combine(GetAppDataPath(), "VideoSettings.xml")
+    End Function
 
     ''' <summary>
     ''' One video channel's mirroring and the LED that lights it.
@@ -47,7 +52,7 @@ Public Class clsVideoSettings
     End Sub
 
     Public Sub SaveVideoSettings()
-        Using f As New IO.StreamWriter(IO.Path.Combine(GetAppDataPath(), SettingsFile))
+        Using f As New IO.StreamWriter(SettingsPath())
             Dim xs As New Xml.Serialization.XmlSerializer(GetType(clsVideoSettings))
             xs.Serialize(f, Me)
         End Using
@@ -57,7 +62,7 @@ Public Class clsVideoSettings
     ''' Reads the saved file back over these settings; without a file they stay as they are.
     ''' </summary>
     Public Sub RestoreVideoSettings()
-        Dim path As String = IO.Path.Combine(GetAppDataPath(), SettingsFile)
+        Dim path As String = SettingsPath()
         If Not IO.File.Exists(path) Then Exit Sub
         Using f As New IO.StreamReader(path)
             Dim xs As New Xml.Serialization.XmlSerializer(GetType(clsVideoSettings))

@@ -51,10 +51,6 @@ Public Class DriverFixture
         caller.Join()
     End Sub
 
-    Public Function SettingsFile() As String
-        Return IO.Path.Combine(GetAppDataPath(), "VideoSettings.xml")
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
         Host.Close()
         SyncContext.Post(Sub() Application.ExitThread(), Nothing)
@@ -113,7 +109,7 @@ Public Class Session
             SharedProxy = fx.Connect(SharedRecorder)
         End If
         SharedRecorder.Clear()
-        If Not keepSettings Then IO.File.Delete(fx.SettingsFile())
+        If Not keepSettings Then IO.File.Delete(clsVideoSettings.SettingsPath())
         Proxy.SetCallback()
         If initialize Then
             Proxy.Initialize("VDB10Tests")

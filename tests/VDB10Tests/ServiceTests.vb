@@ -153,7 +153,7 @@ Public Class ServiceTests
             fx.OnUI(Sub() Assert.Empty(Application.OpenForms.OfType(Of frmMain)()))
             Assert.True(host.IsDisposed)
             Assert.Null(gVideoCTRL)
-            Assert.True(IO.File.Exists(fx.SettingsFile()))
+            Assert.True(IO.File.Exists(clsVideoSettings.SettingsPath()))
             s.Recorder.InitDoneSignal.Reset()
             s.Proxy.Initialize("again")
             Assert.True(s.Recorder.InitDoneSignal.WaitOne(30000))
