@@ -32,6 +32,18 @@ Public Class DisplayTests
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Waits for the picture to take the expected size: Mono applies a resize's width and height
+    ''' as separate window events, and an older one can still arrive after the click.
+    ''' </summary>
+    Private Shared Function PictureSize(ByVal expected As Size) As Size
+        For r As Integer = 1 To 100
+            If gVideoCTRL.pbVideo.Size = expected Then Exit For
+            Thread.Sleep(50)
+        Next
+        Return gVideoCTRL.pbVideo.Size
+    End Function
+
     <Fact>
     Public Sub GrabShowsTheFramesAndUncheckingStopsTheStream()
         Using s As New Session(fx)
@@ -115,17 +127,16 @@ Public Class DisplayTests
     <Fact>
     Public Sub ZoomStepsByTenPercentBetweenFortyAndHundred()
         Using s As New Session(fx)
-            Dim pb As PictureBox = gVideoCTRL.pbVideo
             fx.OnUI(Sub() gVideoCTRL.cmdZoomIn.PerformClick())
-            Assert.Equal(New Size(864, 648), pb.Size)
+            Assert.Equal(New Size(864, 648), PictureSize(New Size(864, 648)))
             For r As Integer = 1 To 5
                 fx.OnUI(Sub() gVideoCTRL.cmdZoomIn.PerformClick())
             Next
-            Assert.Equal(New Size(1440, 1080), pb.Size)
+            Assert.Equal(New Size(1440, 1080), PictureSize(New Size(1440, 1080)))
             For r As Integer = 1 To 7
                 fx.OnUI(Sub() gVideoCTRL.cmdZoomOut.PerformClick())
             Next
-            Assert.Equal(New Size(576, 432), pb.Size)
+            Assert.Equal(New Size(576, 432), PictureSize(New Size(576, 432)))
         End Using
     End Sub
 
