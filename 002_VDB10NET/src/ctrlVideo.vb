@@ -203,12 +203,11 @@ Partial Public Class ctrlVideo
     End Sub
 
     ''' <summary>
-    ''' Saves the frame that the picture shows; a frame grabbed meanwhile waits for it.
+    ''' Saves the frame that the picture shows. It runs on the UI thread, where the frames are
+    ''' swapped, so a frame grabbed meanwhile waits for it.
     ''' </summary>
     Public Sub SaveImage(ByVal filename As String)
-        SyncLock pbVideo
-            pbVideo.Image.Save(filename)
-        End SyncLock
+        pbVideo.Image.Save(filename)
     End Sub
 
 
@@ -760,15 +759,17 @@ Partial Public Class ctrlVideo
                     converter.Convert(ptrBmp, bmpData.Stride * bmp.Height, grabResult)
                     bmp.UnlockBits(bmpData)
                     ' The old frame is disposed only after the new one is assigned, so the box
-                    ' never holds a disposed bitmap. The lock keeps SaveImage's frame whole.
-                    SyncLock pbVideo
-                        Dim buff As Bitmap = CType(pbVideo.Image, Bitmap)
-                        pbVideo.Image = bmp
-                        pbVideo.SizeMode = PictureBoxSizeMode.StretchImage
-                        If buff IsNot Nothing Then
-                            buff.Dispose()
-                        End If
-                    End SyncLock
+                    ' never holds a disposed bitmap. The swap is posted to the UI thread, which
+                    ' paints and saves the frames; Post does not wait, so a Stop called there
+                    ' does not block this thread.
+                    SyncContext.Post(Sub()
+                                         Dim buff As Bitmap = CType(pbVideo.Image, Bitmap)
+                                         pbVideo.Image = bmp
+                                         pbVideo.SizeMode = PictureBoxSizeMode.StretchImage
+                                         If buff IsNot Nothing Then
+                                             buff.Dispose()
+                                         End If
+                                     End Sub, Nothing)
                 End If
             End If
         Catch ex As Exception

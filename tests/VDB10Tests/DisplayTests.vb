@@ -51,8 +51,19 @@ Public Class DisplayTests
             Dim frame As Image = NextFrame()
             Assert.Equal(New Size(1440, 1080), frame.Size)
             Assert.NotNull(NextFrame())
+            ' A frame that the UI thread is using, as a paint does, stays whole while frames arrive.
+            Dim held As Size
+            fx.OnUI(Sub()
+                        Dim shown As Image = gVideoCTRL.pbVideo.Image
+                        Thread.Sleep(300)
+                        held = shown.Size
+                    End Sub)
+            Assert.Equal(New Size(1440, 1080), held)
             fx.OnUI(Sub() gVideoCTRL.tbGrab.PerformClick())
             Assert.False(VideoCamera().StreamGrabber.IsGrabbing)
+            ' A frame posted while the stream stopped is shown before this returns.
+            fx.OnUI(Sub()
+                    End Sub)
             Assert.Null(NextFrame())
         End Using
     End Sub
