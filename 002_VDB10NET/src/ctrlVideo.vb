@@ -79,15 +79,17 @@ Partial Public Class ctrlVideo
     Private Sub ctrlVideo_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         Try
             ' The order is to stop the stream, switch the light off, then close and dispose. The
-            ' light parameter needs an open camera.
-            If videoCamera.StreamGrabber.IsGrabbing Then
-                videoCamera.StreamGrabber.Stop()
-            End If
+            ' light parameter needs an open camera; the camera is closed even when either fails.
+            Try
+                If videoCamera.StreamGrabber.IsGrabbing Then
+                    videoCamera.StreamGrabber.Stop()
+                End If
 
-            videoCamera.Parameters(PLCamera.BslLightDeviceOperationMode).SetValue(PLCamera.BslLightDeviceOperationMode.Off)
-
-            videoCamera.Close()
-            videoCamera.Dispose()
+                videoCamera.Parameters(PLCamera.BslLightDeviceOperationMode).SetValue(PLCamera.BslLightDeviceOperationMode.Off)
+            Finally
+                videoCamera.Close()
+                videoCamera.Dispose()
+            End Try
         Catch ex As Exception
             'report the error
             ExceptionHandler("Disposed", ex, ErrModID)
@@ -100,6 +102,7 @@ Partial Public Class ctrlVideo
             ' If the mode is neither On nor Off, the button keeps its designer text.
             If videoCamera.Parameters(PLCamera.BslLightDeviceOperationMode).GetValue() = PLCamera.BslLightDeviceOperationMode.On Then
                 btnLEDOnOff.Text = "Turn LED Off"
+                btnLEDOnOff.Checked = True
             ElseIf videoCamera.Parameters(PLCamera.BslLightDeviceOperationMode).GetValue() = PLCamera.BslLightDeviceOperationMode.Off Then
                 btnLEDOnOff.Text = "Turn LED On"
             End If
@@ -298,8 +301,9 @@ Partial Public Class ctrlVideo
                     End If
             End Select
             ' This is a placeholder line. MouseMove overwrites it with live coordinates and
-            ' MouseUp removes it, so it must stay at index 0 during a drag.
-            lstStatus.Items.Insert(0, "X= Y=")
+            ' MouseUp removes it, so it must stay at index 0 during a drag. A press that starts no
+            ' drag adds none, as MouseUp would not remove it.
+            If MouseTrackinProgress <> eTrackWhat.off Then lstStatus.Items.Insert(0, "X= Y=")
         Catch ex As Exception
             'report the error
             ExceptionHandler("Panel1_MouseDown", ex, ErrModID)
@@ -525,8 +529,11 @@ Partial Public Class ctrlVideo
         End Select
         If e.Handled Then
             ledval += Inc
-            ' TextChanged clamps the result, so Up at 100 gives 101, which is shown as 100.
+            ' TextChanged clamps the result, so Up at 100 gives 101, which is shown as 100. The
+            ' shown value then sets the light.
             txtLED.Text = CStr(ledval)
+            LEDpercent = CSng(txtLED.Text)
+            videoCamera.Parameters(PLCamera.BslLightDeviceBrightness).SetValue(LEDpercent)
         End If
     End Sub
 
@@ -703,8 +710,8 @@ Partial Public Class ctrlVideo
     End Sub
 
     Private Sub CenterTargetToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CenterTargetToolStripMenuItem.Click
-        gVSettings.TargetX = 320
-        gVSettings.Targety = 240
+        gVSettings.TargetX = CInt(cameraWidth / 2)
+        gVSettings.Targety = CInt(cameraHeight / 2)
         AnnotateDisplay()
     End Sub
 

@@ -131,7 +131,7 @@ Public Class DisplayTests
             Assert.Equal("100", box.Text)
             fx.OnUI(Sub() box.Text = "-7")
             Assert.Equal("0", box.Text)
-            Assert.Equal(50.0F, Brightness())
+            Assert.Equal(100.0F, Brightness())
         End Using
     End Sub
 
