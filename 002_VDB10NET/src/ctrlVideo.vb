@@ -267,7 +267,7 @@ Partial Public Class ctrlVideo
             lstStatus.ResumeLayout()
         End If
     End Sub
-    Private Sub Panel1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbVideo.MouseDown
+    Private Sub pbVideo_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbVideo.MouseDown
         Try
             Select Case e.Button
                 Case Windows.Forms.MouseButtons.Left
@@ -309,7 +309,7 @@ Partial Public Class ctrlVideo
             ExceptionHandler("Panel1_MouseDown", ex, ErrModID)
         End Try
     End Sub
-    Private Sub Panel1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbVideo.MouseMove
+    Private Sub pbVideo_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbVideo.MouseMove
         Dim PtrMovement As Point
         ' Any tracking mode other than off (0) counts as True here.
         If (MouseTrackinProgress) Then
@@ -360,7 +360,7 @@ Partial Public Class ctrlVideo
     End Sub
 
 
-    Private Sub Panel1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbVideo.MouseUp
+    Private Sub pbVideo_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbVideo.MouseUp
         Dim PtrMovement As New Point(e.X, e.Y)
         Try
 
