@@ -239,7 +239,6 @@ Public Class Driver
       gVSettings.ResetVideoSettings()
 
       gVideoCTRL = New ctrlVideo
-      Dim x = VideoHost  ' create it
       ' Showing then hiding forces the window and its handle to be created while leaving it
       ' invisible until ShowUserMenu or ScreenSetFocus.
       VideoHost.Show()

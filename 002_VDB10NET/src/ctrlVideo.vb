@@ -476,8 +476,7 @@ Partial Public Class ctrlVideo
     End Sub
 
     Private Sub ctrlVideo_KeyUp(eventSender As Object, e As KeyEventArgs) Handles Me.KeyUp
-        Dim ownerForm As Form = Me.ParentForm 'cast as Form
-        ProcessAccelerator(ownerForm, e)
+        ProcessAccelerator(Me.ParentForm, e)
     End Sub
 
     'Video display functions
@@ -567,10 +566,9 @@ Partial Public Class ctrlVideo
             End If
         End Get
         Set(value As Boolean)
-            Dim ChCompare As Boolean = True
             Try
                 Select Case value
-                    Case ChCompare
+                    Case True
                         Me.ParentForm.Show()
                         ' Reapplying TopMost after Show matters because the TopMost setter only
                         ' stores the value while the form is hidden.
@@ -770,7 +768,7 @@ Partial Public Class ctrlVideo
                     ' paints and saves the frames; Post does not wait, so a Stop called there
                     ' does not block this thread.
                     SyncContext.Post(Sub()
-                                         Dim buff As Bitmap = CType(pbVideo.Image, Bitmap)
+                                         Dim buff As Image = pbVideo.Image
                                          pbVideo.Image = bmp
                                          pbVideo.SizeMode = PictureBoxSizeMode.StretchImage
                                          If buff IsNot Nothing Then
