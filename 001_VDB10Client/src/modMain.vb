@@ -11,7 +11,14 @@ Friend Module modMain
     Optional ByRef title As String = "MagnetActuator") As MsgBoxResult
         'wraps the standard MsgBox
         'just in case I decide to change the wording of standard boxes
-        Return MsgBox(Prompt, style, title)
+        ' Under Mono the box leaves a Windows Forms context on a thread that had none, so the
+        ' caller's own context is put back once it is closed.
+        Dim callerContext As SynchronizationContext = SynchronizationContext.Current
+        Try
+            Return MsgBox(Prompt, style, title)
+        Finally
+            SynchronizationContext.SetSynchronizationContext(callerContext)
+        End Try
     End Function
 
 End Module

@@ -226,4 +226,26 @@ Public Class ServiceTests
         Assert.Equal("Server error encountered.", fault.Message)
         proxy.Abort()
     End Sub
+
+    <Fact>
+    Public Sub AnErrorBoxLeavesTheCallersThreadWithoutAContextAsItFoundIt()
+        Dim answer As Byte = 1, context As SynchronizationContext = Nothing
+        ' The test plays the operator: it waits for the error box and closes it.
+        Dim closer As New Thread(Sub()
+                                     Dim box As Form = Nothing
+                                     Do Until box IsNot Nothing
+                                         Thread.Sleep(100)
+                                         box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Text = "VDB10NET")
+                                     Loop
+                                     box.Invoke(Sub() box.Close())
+                                 End Sub)
+        closer.Start()
+        fx.InProcess(Sub()
+                         answer = fx.Drv.GrabDirection(12, False)
+                         context = SynchronizationContext.Current
+                     End Sub)
+        closer.Join()
+        Assert.Equal(0, answer)
+        Assert.Null(context)
+    End Sub
 End Class
