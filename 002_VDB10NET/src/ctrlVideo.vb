@@ -708,8 +708,9 @@ Partial Public Class ctrlVideo
     End Sub
 
     Private Sub CenterTargetToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CenterTargetToolStripMenuItem.Click
-        gVSettings.TargetX = CInt(cameraWidth / 2)
-        gVSettings.Targety = CInt(cameraHeight / 2)
+        ' The middle of the shown picture, stored as a press there is stored by the mouse handlers.
+        gVSettings.TargetX = CInt(pbVideo.Width / 2 / DispXZoom - PanOffs.X)
+        gVSettings.Targety = CInt(pbVideo.Height / 2 / DispYZoom - PanOffs.Y)
         AnnotateDisplay()
     End Sub
 

@@ -73,6 +73,18 @@ Public Class AnnotationTests
     End Sub
 
     <Fact>
+    Public Sub CrosshairToCenterDrawsTheTargetsInTheMiddleOfThePicture()
+        Using s As New Session(fx)
+            fx.OnUI(Sub()
+                        gVideoCTRL.chkShowTarg.Checked = True
+                        gVideoCTRL.CenterTargetToolStripMenuItem.PerformClick()
+                    End Sub)
+            Dim bmp As Bitmap = Snapshot()
+            Assert.Equal(Color.Yellow.ToArgb(), bmp.GetPixel(bmp.Width \ 2 + 40, bmp.Height \ 2).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SizeDragSetsTheTargetsHalfLength()
         Using s As New Session(fx)
             fx.OnUI(Sub() gVideoCTRL.cmbTrack.SelectedIndex = 3)
